@@ -95,7 +95,7 @@ Public Class CRM_CRMAgents
             ' instead of failing.
             If IsNothing(HttpContext.Current.Session("HoCode")) Then
                 htmlrow.AppendLine("<Ul>")
-                htmlrow.AppendLine("<li><a><span style='color:red'>Session Expired</span></a><li>")
+                htmlrow.AppendLine("<li><a><span style='color:red'>Session Expired</span></a></li>")
                 htmlrow.AppendLine("</Ul>")
                 Return htmlrow.ToString
             End If
@@ -245,10 +245,9 @@ Public Class CRM_CRMAgents
                     sbr.AppendLine("<td style='width: 5%;' class='CrmTdBorder'>")
                     sbr.AppendLine("   ")
                     sbr.AppendLine("</td>")
-
+                    sbr.AppendLine("</tr>")
                 Next
                 sbr.AppendLine("</tbody>")
-                sbr.AppendLine("</tr>")
 
                 sbr.AppendLine("</table>")
 
@@ -513,7 +512,7 @@ Public Class CRM_CRMAgents
             data = objCRMBll.SaveCRMAgentMapping(objCRMAgentsDto)
 
             ' The returned string is converted to Boolean, so it must be "True"/"False" or numeric
-            ' text. Anything else throws and is logged.
+            ' text. Anything else throws, is logged and is shown as an error on saving.
             If data Then
                 txtgroup.Value = String.Empty
                 hdnGroup.Value = ""
@@ -530,6 +529,8 @@ Public Class CRM_CRMAgents
             dispDiv()
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.RunScript(Me, "ShowError('Error','Error on Saving');", True)
+            dispDiv()
         End Try
 
     End Sub
