@@ -277,8 +277,8 @@ Public Class CRM_CRMAgents
             tb.Columns.Add("AgentCode")
             Select Case e.CommandName
                 Case "AddRow"
-                    Dim txtgrp As HtmlInputText = (CType(rptAgent.Controls(0).Controls(0), Control)).FindControl("txtAgents")
-                    Dim hdngrp As HtmlInputHidden = (CType(rptAgent.Controls(0).Controls(0), Control)).FindControl("hdnAgentcode")
+                    Dim txtgrp As HtmlInputText = rptAgent.Controls(0).Controls(0).FindControl("txtAgents")
+                    Dim hdngrp As HtmlInputHidden = rptAgent.Controls(0).Controls(0).FindControl("hdnAgentcode")
 
                     ' The hidden agent code, not the visible text, decides whether an agent was
                     ' chosen.
@@ -289,23 +289,19 @@ Public Class CRM_CRMAgents
                         Exit Sub
                     End If
 
-                    Dim Repeater1 As Repeater = Me.rptAgent
                     tb.Clear()
                     ' The current list is rebuilt from hidUsname and hidUsCode in each item, so
                     ' those fields are the only record of unsaved rows.
                     For dtk = 0 To rptAgent.Items.Count - 1
                         dr = tb.NewRow
-                        dr.Item("AgentName") = DirectCast(Repeater1.Items(dtk).FindControl("hidUsname"), HtmlInputHidden).Value
-                        dr.Item("AgentCode") = DirectCast(Repeater1.Items(dtk).FindControl("hidUsCode"), HtmlInputHidden).Value
+                        dr.Item("AgentName") = DirectCast(rptAgent.Items(dtk).FindControl("hidUsname"), HtmlInputHidden).Value
+                        dr.Item("AgentCode") = DirectCast(rptAgent.Items(dtk).FindControl("hidUsCode"), HtmlInputHidden).Value
                         tb.Rows.Add(dr)
                     Next
 
-                    Dim txtgrp1 As HtmlInputHidden = (CType(rptAgent.Controls(0).Controls(0), Control)).FindControl("hdnAgentcode")
-
-
                     ' A code containing a single quote makes this filter expression invalid. The
                     ' exception is logged and the list stays unchanged.
-                    isduplicate = tb.Select("AgentCode='" & txtgrp1.Value & "'").Count
+                    isduplicate = tb.Select("AgentCode='" & hdngrp.Value & "'").Count
 
                     If isduplicate <> 0 Then
                         _genFun.RunScript(Me, "ShowError('Warning','Already added');", False)
@@ -314,15 +310,14 @@ Public Class CRM_CRMAgents
                         Exit Sub
                     End If
                     dr = tb.NewRow
-                    dr.Item("AgentName") = DirectCast(rptAgent.Controls(0).Controls(0).FindControl("txtAgents"), HtmlInputText).Value
-                    dr.Item("AgentCode") = DirectCast(rptAgent.Controls(0).Controls(0).FindControl("hdnAgentcode"), HtmlInputHidden).Value
+                    dr.Item("AgentName") = txtgrp.Value
+                    dr.Item("AgentCode") = hdngrp.Value
                     tb.Rows.Add(dr)
                     tb.AcceptChanges()
                     rptAgent.DataSource = tb
                     rptAgent.DataBind()
 
                 Case "Delete"
-                    Dim Repeater1 As Repeater = Me.rptAgent
                     tb.Clear()
                     For dtt = 0 To rptAgent.Items.Count - 1
                         ' Every item whose slnohidden equals the command argument is dropped. The
@@ -375,12 +370,11 @@ Public Class CRM_CRMAgents
             End If
 
 
-            Dim Repeater1 As Repeater = Me.rptAgent
             tb.Clear()
             For dtk = 0 To rptAgent.Items.Count - 1
                 dr = tb.NewRow
-                dr.Item("AgentName") = DirectCast(Repeater1.Items(dtk).FindControl("hidUsname"), HtmlInputHidden).Value
-                dr.Item("AgentCode") = DirectCast(Repeater1.Items(dtk).FindControl("hidUsCode"), HtmlInputHidden).Value
+                dr.Item("AgentName") = DirectCast(rptAgent.Items(dtk).FindControl("hidUsname"), HtmlInputHidden).Value
+                dr.Item("AgentCode") = DirectCast(rptAgent.Items(dtk).FindControl("hidUsCode"), HtmlInputHidden).Value
                 tb.Rows.Add(dr)
             Next
 
