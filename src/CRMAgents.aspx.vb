@@ -87,7 +87,7 @@ Public Class CRM_CRMAgents
     ''' </summary>
     <System.Web.Services.WebMethod()>
     Public Shared Function LoadAjax(paramData As Dictionary(Of String, String)) As String
-        Dim stuDataTable As New DataTable
+        Dim resultTable As New DataTable
         Dim htmlrow As New StringBuilder
         htmlrow.Append("")
         Try
@@ -106,28 +106,28 @@ Public Class CRM_CRMAgents
                     Dim objCrmBll As New CrmBLL
                     ' The filter reaches LoadAgents uppercased and with each single quote doubled.
                     ' Highlighting below uses the filter as typed.
-                    stuDataTable = objCrmBll.LoadAgents(paramData("sFilter").ToUpper.Replace("'", "''"))
-                    If stuDataTable.Rows.Count > 0 Then
+                    resultTable = objCrmBll.LoadAgents(paramData("sFilter").ToUpper.Replace("'", "''"))
+                    If resultTable.Rows.Count > 0 Then
                         htmlrow.AppendLine("<Ul>")
                     End If
-                    For Each row As DataRow In stuDataTable.Rows
+                    For Each row As DataRow In resultTable.Rows
                         ' Names and codes pass through JsArg because they sit inside a JavaScript
                         ' string inside an HTML attribute.
                         htmlrow.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertAgents('" & JsArg(row("USC_NAME")) & "','" & JsArg(row("US_CODE")) & "');"">" & HighlightMatch(row("USC_NAME").ToString, paramData("sFilter").ToString) & "</a></li>")
                     Next
-                    If stuDataTable.Rows.Count > 0 Then
+                    If resultTable.Rows.Count > 0 Then
                         htmlrow.AppendLine("</Ul>")
                     End If
                 Case "Group"
                     Dim objCrmBll As New CrmBLL
-                    stuDataTable = objCrmBll.LoadGroups(paramData("sFilter").ToUpper.Replace("'", "''"))
-                    If stuDataTable.Rows.Count > 0 Then
+                    resultTable = objCrmBll.LoadGroups(paramData("sFilter").ToUpper.Replace("'", "''"))
+                    If resultTable.Rows.Count > 0 Then
                         htmlrow.AppendLine("<Ul>")
                     End If
-                    For Each row As DataRow In stuDataTable.Rows
+                    For Each row As DataRow In resultTable.Rows
                         htmlrow.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertGroup('" & JsArg(row("SGC_DESC")) & "','" & JsArg(row("SG_CODE")) & "');"">" & HighlightMatch(row("SGC_DESC").ToString, paramData("sFilter").ToString) & "</a></li>")
                     Next
-                    If stuDataTable.Rows.Count > 0 Then
+                    If resultTable.Rows.Count > 0 Then
                         htmlrow.AppendLine("</Ul>")
                     End If
 
@@ -277,14 +277,14 @@ Public Class CRM_CRMAgents
             tb.Columns.Add("AgentCode")
             Select Case e.CommandName
                 Case "AddRow"
-                    Dim txtgrp As HtmlInputText = rptAgent.Controls(0).Controls(0).FindControl("txtAgents")
-                    Dim hdngrp As HtmlInputHidden = rptAgent.Controls(0).Controls(0).FindControl("hdnAgentcode")
+                    Dim headerAgents As HtmlInputText = rptAgent.Controls(0).Controls(0).FindControl("txtAgents")
+                    Dim headerAgentcode As HtmlInputHidden = rptAgent.Controls(0).Controls(0).FindControl("hdnAgentcode")
 
                     ' The hidden agent code, not the visible text, decides whether an agent was
                     ' chosen.
-                    If hdngrp.Value.Trim.Length = 0 Then
+                    If headerAgentcode.Value.Trim.Length = 0 Then
                         _genFun.RunScript(Me, "ShowError('Warning','Agent  Cannot be Empty');", False)
-                        txtgrp.Focus()
+                        headerAgents.Focus()
                         dispDiv()
                         Exit Sub
                     End If
@@ -301,17 +301,17 @@ Public Class CRM_CRMAgents
 
                     ' A code containing a single quote makes this filter expression invalid. The
                     ' exception is logged and the list stays unchanged.
-                    isduplicate = tb.Select("AgentCode='" & hdngrp.Value & "'").Count
+                    isduplicate = tb.Select("AgentCode='" & headerAgentcode.Value & "'").Count
 
                     If isduplicate <> 0 Then
                         _genFun.RunScript(Me, "ShowError('Warning','Already added');", False)
-                        txtgrp.Focus()
+                        headerAgents.Focus()
                         dispDiv()
                         Exit Sub
                     End If
                     dr = tb.NewRow
-                    dr.Item("AgentName") = txtgrp.Value
-                    dr.Item("AgentCode") = hdngrp.Value
+                    dr.Item("AgentName") = headerAgents.Value
+                    dr.Item("AgentCode") = headerAgentcode.Value
                     tb.Rows.Add(dr)
                     tb.AcceptChanges()
                     rptAgent.DataSource = tb
