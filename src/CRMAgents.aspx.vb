@@ -422,7 +422,7 @@ Public Class CRM_CRMAgents
         Dim objCRMAgentsDto As New Cylaza.Mediware.CAS.Core.CRMAgentsMappingDto()
         Dim objCRMBLL As Cylaza.Mediware.CAS.Domain.CrmBLL = New Cylaza.Mediware.CAS.Domain.CrmBLL()
 
-        Dim objCRMAgent As New Cylaza.Mediware.CAS.Core.CRMAgents
+        Dim objCRMAgent As Cylaza.Mediware.CAS.Core.CRMAgents
         Dim lstCRMAgents As New List(Of Cylaza.Mediware.CAS.Core.CRMAgents)
         Dim genFunc = New GenFunction()
         Dim ret As Integer
@@ -470,7 +470,6 @@ Public Class CRM_CRMAgents
         Try
             objCRMAgentsDto = New Cylaza.Mediware.CAS.Core.CRMAgentsMappingDto()
             objCRMBll = New Cylaza.Mediware.CAS.Domain.CrmBLL
-            objCRMAgent = New Cylaza.Mediware.CAS.Core.CRMAgents()
             lstCRMAgents = New List(Of Cylaza.Mediware.CAS.Core.CRMAgents)
 
             If hdnGroup.Value = "" Then
